@@ -9,6 +9,7 @@ Public Class ShutdownOrganizer
     Friend WithEvents banner As New AdsJumboWinForm.BannerAds With {.Dock = DockStyle.Top, .Height = 60}
     Friend WithEvents clock As New Timer With {.Interval = 1000}
     Friend WithEvents tray As New NotifyIcon With {.Icon = SystemIcons.Application, .Text = "Shutdown Timer"}
+    Private cboAction As ComboBox
     Friend WithEvents chkAutostart As CheckBox
     Friend WithEvents chkMinimize As CheckBox
 
@@ -23,7 +24,8 @@ Public Class ShutdownOrganizer
         Text = "Shutdown Timer"
         Width = 840
         Height = 440
-        AddSetting(Of ComboBox)("Aktion", "Action").Items.AddRange({"Herunterfahren", "Neu starten", "Abmelden"})
+        cboAction = AddSetting(Of ComboBox)("Aktion", "Action")
+        cboAction.Items.AddRange({"Herunterfahren", "Neu starten", "Abmelden"})
         AddSetting(Of ComboBox)("Zeitpunkt", "Timer").Items.AddRange({"Täglich", "Datum", "Wochentage", "Countdown"})
         AddSetting(Of TextBox)("Täglich (HH:mm)", "TimerDailyValue")
         AddSetting(Of TextBox)("Datum (dd.MM.yyyy HH:mm)", "TimerDateTimeValue")
@@ -64,7 +66,8 @@ Public Class ShutdownOrganizer
     End Sub
 
     Private Sub ShutdownOrganizer_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        If My.Settings.SettingsAutominimize = "true" Then WindowState = FormWindowState.Minimized
+        ' Minimized once the window is up, so that the minimizing reaches the Resize handler.
+        If My.Settings.SettingsAutominimize = "true" Then BeginInvoke(Sub() WindowState = FormWindowState.Minimized)
     End Sub
 
     ' Every setting is written back, not only the changed ones: Mono saves a setting never assigned in a run as empty.
@@ -110,7 +113,8 @@ Public Class ShutdownOrganizer
         Try
             target = ActionTime()
         Catch ex As Exception
-            MessageBox.Show("Der Timer wurde nicht aktiviert: " & ex.Message, Text)
+            MessageBox.Show("Der Timer wurde nicht aktiviert: " &
+                If(TypeOf ex Is ArgumentException, ex.Message, "Der Wert für den Zeitpunkt ist ungültig."), Text)
             Return
         End Try
         reminded = False
@@ -149,11 +153,11 @@ Public Class ShutdownOrganizer
             Process.Start("shutdown", actionArguments(Array.IndexOf(choices("Action"), My.Settings.Action)))
             Return
         End If
-        lblState.Text = "Aktion am " & target.ToString("dd.MM.yyyy HH:mm:ss") & ", noch " & left.ToString("d\.hh\:mm\:ss")
+        lblState.Text = "Aktion am " & target.ToString("dd.MM.yyyy HH:mm:ss") & ", noch " & TimeSpan.FromSeconds(Math.Ceiling(left.TotalSeconds)).ToString()
         If left.TotalMinutes <= 1 AndAlso Not reminded AndAlso My.Settings.ReminderDesktop = "true" Then
             reminded = True
-            tray.BalloonTipText = "Aktion in einer Minute: " & My.Settings.Action &
-                If(My.Settings.ReminderShowShutdwonTime = "true", " um " & target.ToString("HH:mm:ss"), "")
+            tray.BalloonTipText = cboAction.Text & " in einer Minute" &
+                If(My.Settings.ReminderShowShutdwonTime = "true", ", um " & target.ToString("HH:mm:ss"), "")
             tray.Visible = True
             tray.ShowBalloonTip(10000)
         End If
@@ -177,6 +181,7 @@ Public Class ShutdownOrganizer
     Private Sub ShutdownOrganizer_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         If WindowState = FormWindowState.Minimized AndAlso chkMinimize.Checked Then
             tray.Visible = True
+            ' Mono takes a minimized window for hidden already: only a shown one is withdrawn by Hide.
             WindowState = FormWindowState.Normal
             Visible = True
             Hide()

@@ -127,7 +127,7 @@ Public Class ShutdownOrganizerTests
     End Sub
 
     <Theory>
-    <InlineData("true", " um ")>
+    <InlineData("true", ", um ")>
     <InlineData("false", "")>
     Public Sub ReminderComesAMinuteBefore(showTime As String, timeText As String)
         Open("Timer", "countdown", "TimerCountdownValue", "61,Sekunden", "ReminderShowShutdwonTime", showTime)
@@ -135,7 +135,7 @@ Public Class ShutdownOrganizerTests
         Assert.Equal("", form.tray.BalloonTipText)
         WaitFor(Function() form.tray.BalloonTipText <> "")
         Dim target = form.lblState.Text.Substring("Aktion am dd.MM.yyyy ".Length, 8)
-        Assert.Equal("Aktion in einer Minute: shutdown" & If(timeText = "", "", timeText & target), form.tray.BalloonTipText)
+        Assert.Equal("Herunterfahren in einer Minute" & If(timeText = "", "", timeText & target), form.tray.BalloonTipText)
     End Sub
 
     <Fact>
@@ -149,9 +149,8 @@ Public Class ShutdownOrganizerTests
     End Sub
 
     <Fact>
-    Public Sub MinimizeHidesIntoTheTrayAndTheIconBringsTheWindowBack()
-        Open("SettingsMinimize", "true")
-        form.WindowState = FormWindowState.Minimized
+    Public Sub MinimizedStartHidesIntoTheTrayAndTheIconBringsTheWindowBack()
+        Open("SettingsMinimize", "true", "SettingsAutominimize", "true")
         WaitFor(Function() form.tray.Visible)
         Assert.False(form.Visible)
         form.tray_Click(form.tray, EventArgs.Empty)
