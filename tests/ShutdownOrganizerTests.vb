@@ -80,8 +80,8 @@ Public Class ShutdownOrganizerTests
         form.btnActivate.PerformClick()
         Assert.True(form.clock.Enabled)
         WaitFor(Function() File.ReadAllLines(record).Length = 2)
-        ' The additional program, here the stand-in with no arguments, comes first.
-        Assert.Equal({"", "/r /t 0"}, File.ReadAllLines(record))
+        ' The additional program here is the stand-in with no arguments; both run at once, so their order varies.
+        Assert.Equal({"", "/r /t 0"}, File.ReadAllLines(record).OrderBy(Function(line) line))
         Assert.False(form.clock.Enabled)
     End Sub
 
