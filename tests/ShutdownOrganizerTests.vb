@@ -7,7 +7,7 @@ Public Class ShutdownOrganizerTests
 
     Private Shared ReadOnly stubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs"))
     Private ReadOnly record As String = Path.GetTempFileName()
-    Private ReadOnly dialogs As New List(Of String)
+    Private dialogs As Integer
     Private form As ShutdownOrganizer
 
     Shared Sub New()
@@ -38,13 +38,13 @@ Public Class ShutdownOrganizerTests
         Return form.pnlSettings.Controls.Cast(Of Control)().First(Function(control) name.Equals(control.Tag))
     End Function
 
-    ' Answers the next modal dialog with the given text, as a user would, and notes its caption.
+    ' Answers the next modal dialog with the given text, as a user would, and counts it.
     Private Sub Answer(text As String)
         Dim wait As New Timer With {.Interval = 100, .Enabled = True}
         AddHandler wait.Tick, Sub()
                                   For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
                                       wait.Stop()
-                                      dialogs.Add(dialog.Text)
+                                      dialogs += 1
                                       For Each box In dialog.Controls.OfType(Of TextBox)() : box.Text = text : Next
                                       dialog.DialogResult = DialogResult.OK
                                   Next
@@ -74,7 +74,7 @@ Public Class ShutdownOrganizerTests
     End Sub
 
     <Fact>
-    Public Sub CountdownRunsAdditionalThenTheAction()
+    Public Sub CountdownRunsAdditionalAndTheAction()
         Open("Timer", "countdown", "TimerCountdownValue", "1,Sekunden", "Action", "restart",
              "Additional", "true", "AdditionalValue", Path.Combine(stubs, "shutdown"))
         form.btnActivate.PerformClick()
@@ -107,7 +107,7 @@ Public Class ShutdownOrganizerTests
         Open("Timer", timer, setting, value)
         Answer("")
         form.btnActivate.PerformClick()
-        Assert.Single(dialogs)
+        Assert.Equal(1, dialogs)
         Assert.False(form.clock.Enabled)
         Assert.Equal("Aktivieren", form.btnActivate.Text)
     End Sub
@@ -171,7 +171,7 @@ Public Class ShutdownOrganizerTests
         Answer("geheim")
         form.btnActivate.PerformClick()
         Assert.False(form.clock.Enabled)
-        Assert.Equal(3, dialogs.Count)
+        Assert.Equal(3, dialogs)
     End Sub
 
     <Fact>
