@@ -93,16 +93,18 @@ Public Class ShutdownOrganizer
                 Dim days = My.Settings.TimerCustomValue.Split(","c)
                 Dim time = Date.ParseExact(days(7), "HH:mm", culture)
                 For i = 0 To 7
+                    Dim day = time.AddDays(i)
                     ' The flags run from Monday to Sunday.
-                    If days((time.AddDays(i).DayOfWeek + 6) Mod 7) = "1" AndAlso time.AddDays(i) > Now Then Return time.AddDays(i)
+                    If days((day.DayOfWeek + 6) Mod 7) = "1" AndAlso day > Now Then Return day
                 Next
                 Throw New ArgumentException("Kein Wochentag ausgewählt.")
             Case Else
                 Dim countdown = My.Settings.TimerCountdownValue.Split(","c)
+                Dim count = Integer.Parse(countdown(0))
                 Select Case countdown(1)
-                    Case "Sekunden" : Return Now.AddSeconds(Integer.Parse(countdown(0)))
-                    Case "Minuten" : Return Now.AddMinutes(Integer.Parse(countdown(0)))
-                    Case "Stunden" : Return Now.AddHours(Integer.Parse(countdown(0)))
+                    Case "Sekunden" : Return Now.AddSeconds(count)
+                    Case "Minuten" : Return Now.AddMinutes(count)
+                    Case "Stunden" : Return Now.AddHours(count)
                 End Select
                 Throw New ArgumentException("Unbekannte Einheit: " & countdown(1))
         End Select
