@@ -5,6 +5,10 @@ Namespace My
 
 Partial Class MyApplication
 
+    ' The runtime may ask more than once: each library is loaded once and that copy handed back.
+    Private newtonsoftJsonAssembly As [Assembly]
+    Private adsJumboAssembly As [Assembly]
+
     Private Sub AppStart(ByVal sender As Object, ByVal e As StartupEventArgs) Handles Me.Startup
 
         ' Registered in Startup, before the main form exists, so the embedded libraries load
@@ -19,7 +23,8 @@ Partial Class MyApplication
         Dim asmName As New AssemblyName(e.Name)
         ' Only the simple name is compared, so any requested version gets the embedded copy.
         If asmName.Name = "Newtonsoft.Json" Then
-            Return [Assembly].Load(My.Resources.Newtonsoft_Json)
+            If newtonsoftJsonAssembly Is Nothing Then newtonsoftJsonAssembly = [Assembly].Load(My.Resources.Newtonsoft_Json)
+            Return newtonsoftJsonAssembly
         End If
 
         ' Nothing lets the other resolve handler try.
@@ -30,7 +35,8 @@ Partial Class MyApplication
 
         Dim asmName As New AssemblyName(e.Name)
         If asmName.Name = "AdsJumboWinForm" Then
-            Return [Assembly].Load(My.Resources.AdsJumboWinForm)
+            If adsJumboAssembly Is Nothing Then adsJumboAssembly = [Assembly].Load(My.Resources.AdsJumboWinForm)
+            Return adsJumboAssembly
         End If
 
         Return Nothing
